@@ -582,7 +582,7 @@ Public Class frmMain
             objPres = objPPT.Presentations.Open(lstResult.Items(i).ToString, True, False, False)
             For Each objSlide In objPres.Slides
                 For Each objElement In objSlide.Shapes      '検索
-                    lng = SearchText(objElement, strSearch)     '全スライドをサーチ
+                    lng = New clsSerachDefault().SearchText(objElement, strSearch)     '全スライドをサーチ
                     If lng = 1 Then Exit For
                 Next
                 If lng = 1 Then Exit For

@@ -102,7 +102,7 @@ Friend Class TempEntryWriter
                 ' A 12-byte encryption header goes before the data, which is why 12 is added to
                 ' the compressed size.
                 Dim eh(11) As Byte
-                Dim ct As Long = zae.ModifiedTime << 16
+                Dim ct As Long = CLng(zae.ModifiedTime) << 16
                 es.WriteEncryptionHeader(ct, eh)
                 tempStream.Write(eh, 0, eh.Length)
                 ' Only the low 32 bits of the store length are passed as the copy count.
