@@ -30,6 +30,7 @@ Public Class ProgramTests
     Public Sub StartsAsTheLimitedEdition()
         Dim f As ObneBex.frmMain = StartMain()
         Assert.That(f.Text, [Is].EqualTo("モジサーチ (機能限定版)"))
+        Assert.That(f.lvResultFinal.Width, [Is].EqualTo(f.SplitContainer1.Panel1.Width - 2), "the result list fills its panel")
         Assert.That(f.license_ToolStripMenuItem.Available Or f.preferences_ToolStripMenuItem.Available Or f.uninstall_ToolStripMenuItem.Available, [Is].False)
         ' Search targets are fixed in the limited edition, and its settings are written.
         Assert.That(f.Page_ToolStripMenuItem1.Enabled Or f.Note_ToolStripMenuItem1.Enabled Or f.Master_ToolStripMenuItem1.Enabled, [Is].False)

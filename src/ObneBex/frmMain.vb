@@ -252,6 +252,9 @@ Public Class frmMain
         ' position is subtracted.
         Label2.Top = Label2.Top - PictureBox1.Top
         Label2.Left = Label2.Left - PictureBox1.Left
+        ' Lays the form out for its size once it is shown: under Mono the last Resize before Load
+        ' comes before the split panels have their sizes, which leaves the result list 1x1.
+        frmMain_Resize(Me, EventArgs.Empty)
 
         Dim objPPT
         ' Only used to check that PowerPoint can be started and to read its version. The reference
