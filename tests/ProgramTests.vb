@@ -86,17 +86,15 @@ Public Class ProgramTests
 
     <Test>
     Public Sub CancelStopsTheSearch()
-        For i As Integer = 1 To 20
-            MakeDeck(Path.Combine(dir, "many" & i & ".pptx"), "", "alpha beta")
-        Next
         Dim f As ObneBex.frmMain = StartMain()
         f.txtFolderName.Text = dir
         f.txtSearchWord.Text = "alpha"
         f.btnSearch.PerformClick()
+        ' The worker waits for the form to take its first path, so the flag is up before it looks.
         f.btnCancel.PerformClick()
         Pump(Function() f.pnlFolderSelect.Enabled, 10)
         Assert.That(f.btnSearch.Visible And f.pnlFolderSelect.Enabled, [Is].True)
-        Assert.That(f.ToolStripStatusLabelCnt.Text, Does.Not.StartWith("22"))
+        Assert.That(f.ToolStripStatusLabelCnt.Text & f.lvResultFinal.Items.Count, [Is].EqualTo("0"))
     End Sub
 
     <Test>
@@ -242,11 +240,13 @@ Public Class ProgramTests
     End Sub
 
     <Test>
-    Public Sub ResizeKeepsTheLayoutAndQuitCloses()
+    Public Sub ResizeAndSplitterKeepTheLayoutAndQuitCloses()
         Dim f As ObneBex.frmMain = StartMain()
         f.Size = New Drawing.Size(900, 700)
         Assert.That(f.pnlFolderSelect.Width & "," & f.SplitContainer1.Height, [Is].EqualTo("861,430"))
         Assert.That(f.btnSelectFile.Left, [Is].EqualTo(861 - 124))
+        f.SplitContainer1.SplitterDistance = 100
+        Assert.That(f.lvResultFinal.Height & "," & f.txtLog.Height, [Is].EqualTo(f.SplitContainer1.Panel1.Height & "," & (f.SplitContainer1.Panel2.Height - 2)))
         f.quit_ToolStripMenuItem.PerformClick()
         Assert.That(f.IsDisposed, [Is].True)
     End Sub
