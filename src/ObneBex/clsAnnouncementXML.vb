@@ -30,7 +30,7 @@ Public Class clsAnnouncementXML
             Dim nodes As XmlNodeList = doc.SelectNodes("/rss/channel/item")
             For i As Integer = 0 To Math.Min(nodes.Count, 20) - 1
                 items(i + 1) = ReadItem(nodes(i))
-                items_announcement(i) = ReadItem(nodes(i))
+                items_announcement(i) = items(i + 1)
             Next
         Catch ex As Exception
             Console.WriteLine("announcement: " + ex.Message)
