@@ -255,6 +255,9 @@ Public Class frmMain
         ' Lays the form out for its size once it is shown: under Mono the last Resize before Load
         ' comes before the split panels have their sizes, which leaves the result list 1x1.
         frmMain_Resize(Me, EventArgs.Empty)
+        ' Mono counts a smaller window frame than Windows, so the split panels reach into the status
+        ' strip: keep the strip on top.
+        StatusStrip1.BringToFront()
 
         Dim objPPT
         ' Only used to check that PowerPoint can be started and to read its version. The reference
