@@ -35,7 +35,7 @@ Friend Class Crc32
     Public Function gw(ByVal crc As Long, ByVal buffer() As Byte, ByVal offset As Integer, ByVal count As Integer) As Long
         Dim c As Long = (crc And &HFFFFFFFFL) Xor &HFFFFFFFFL
         For i As Integer = offset To offset + count - 1
-            c = table(CInt((c Xor buffer(i)) And &HFFL)) Xor (c >> 8)
+            c = UpdateByte(c, buffer(i))
         Next
         Return c Xor &HFFFFFFFFL
     End Function
