@@ -41,7 +41,7 @@ Public Class clsAnnouncementXML
     Private Sub ClearItems()
         For i As Integer = 0 To 20
             items(i) = New AnnouncementItem
-            If i < 20 Then items_announcement(i) = New AnnouncementItem
+            If i > 0 Then items_announcement(i - 1) = items(i)
         Next
     End Sub
 
