@@ -193,6 +193,24 @@ Public Class ZipTests
     End Sub
 
     <Test>
+    Public Sub WritesAndReadsBackTheZip64ExtraField()
+        Dim zip As New C1ZipFile
+        Dim written As New C1ZipEntry(zip) With {.EntryName = "big.bin", .CommentText = "", .UncompressedSizeRaw = 5000000000L, .CompressedSizeRaw = 4500000000L}
+        written.PrepareZip64Extra()
+        Dim headers As New MemoryStream
+        written.WriteLocalHeader(headers)
+        Dim local As New C1ZipEntry(zip)
+        Assert.IsTrue(local.ReadLocalHeader(headers))
+        CollectionAssert.AreEqual(written.ExtraData, local.ExtraData, "the extra field follows the name")
+        headers.SetLength(0)
+        written.WriteCentralHeader(headers)
+        headers.Position = 0
+        Dim central As New C1ZipEntry(zip)
+        Assert.IsTrue(central.ReadCentralHeader(headers))
+        Assert.AreEqual({5000000000L, 4500000000L}, {central.SizeUncompressedLong, central.SizeCompressedLong})
+    End Sub
+
+    <Test>
     Public Sub RefusesAFileThatIsNotAZip()
         Dim file As String = Path.Combine(dir, "not.pptx")
         IO.File.WriteAllText(file, "just some text, no archive")

@@ -105,11 +105,10 @@ Friend Class TempEntryWriter
                 Dim ct As Long = CLng(zae.ModifiedTime) << 16
                 es.WriteEncryptionHeader(ct, eh)
                 tempStream.Write(eh, 0, eh.Length)
-                ' Only the low 32 bits of the store length are passed as the copy count.
-                C1ZipFile.CopyStream(es, dataStream, dataStream.Length And &HFFFFFFFFL)
+                C1ZipFile.CopyStream(es, dataStream, dataStream.Length)
                 zae.CompressedSizeRaw = MyBase.SizeCompressedLong + 12
             Else
-                C1ZipFile.CopyStream(tempStream, dataStream, dataStream.Length And &HFFFFFFFFL)
+                C1ZipFile.CopyStream(tempStream, dataStream, dataStream.Length)
                 zae.CompressedSizeRaw = MyBase.SizeCompressedLong
             End If
             zae.UncompressedSizeRaw = MyBase.SizeUncompressedLong

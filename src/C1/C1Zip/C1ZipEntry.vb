@@ -299,6 +299,8 @@ Namespace C1.C1Zip
                 End If
             End If
 
+            ' The file name comes before the extra field.
+            br.ReadBytes(CInt(Me.NameLength))
             If (Me.ExtraLength > 0) Then
                 Me.ExtraData = br.ReadBytes(CInt(Me.ExtraLength))
                 ParseExtraField()
@@ -373,8 +375,10 @@ Namespace C1.C1Zip
                 Me.LocalHeaderOffset > UInt32.MaxValue Then
 
                 Using ms As New IO.MemoryStream()
-                    Using sw As New IO.StreamWriter(ms)
-                        sw.Write(&H1)
+                    Using sw As New IO.BinaryWriter(ms)
+                        ' Header ID, then the data size, which is filled in once the values are written.
+                        sw.Write(Zip64ExtraId)
+                        sw.Write(CUShort(0))
                         If Me.UncompressedSizeRaw > UInt32.MaxValue Then
                             sw.Write(Me.UncompressedSizeRaw)
                         End If
@@ -386,6 +390,7 @@ Namespace C1.C1Zip
                         End If
                         sw.Flush()
                         Me.ExtraData = ms.ToArray()
+                        BitConverter.GetBytes(CUShort(Me.ExtraData.Length - 4)).CopyTo(Me.ExtraData, 2)
                         Me.ExtraLength = CShort(Me.ExtraData.Length)
 
                         Me.VersionNeeded = CShort(45)
