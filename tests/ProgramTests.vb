@@ -29,6 +29,7 @@ Public Class ProgramTests
     <Test>
     Public Sub StartsAsTheLimitedEdition()
         Dim f As ObneBex.frmMain = StartMain()
+        Assert.That(StartPaths, [Is].EqualTo(String.Join("", Environment.GetCommandLineArgs().Skip(1).Select(Function(a) a & Environment.NewLine))), "one path a line")
         Assert.That(f.Text, [Is].EqualTo("モジサーチ (機能限定版)"))
         Assert.That(f.lvResultFinal.Width, [Is].EqualTo(f.SplitContainer1.Panel1.Width - 2), "the result list fills its panel")
         Assert.That(f.license_ToolStripMenuItem.Available Or f.preferences_ToolStripMenuItem.Available Or f.uninstall_ToolStripMenuItem.Available, [Is].False)
@@ -92,6 +93,8 @@ Public Class ProgramTests
         f.btnSearch.PerformClick()
         ' The worker waits for the form to take its first path, so the flag is up before it looks.
         f.btnCancel.PerformClick()
+        ' A search asked for before the worker has stopped starts no second worker.
+        f.btnSearch.PerformClick()
         Pump(Function() f.pnlFolderSelect.Enabled, 10)
         Assert.That(f.btnSearch.Visible And f.pnlFolderSelect.Enabled, [Is].True)
         Assert.That(f.ToolStripStatusLabelCnt.Text & f.lvResultFinal.Items.Count, [Is].EqualTo("0"))
@@ -100,19 +103,19 @@ Public Class ProgramTests
     <Test>
     Public Sub TemplateColourFilter()
         Dim deck As String = Path.Combine(dir, "colour.pptx")
-        MakeDeck(deck, "", "alpha", "alpha||0000FF")
+        MakeDeck(deck, "", "alpha||0000FF", "alpha", "alpha||00FF00")
         Dim f As ObneBex.frmMain = StartMain()
         Dim pages = Function() String.Join(",", Rows(f).Select(Function(r) r.Split("|"c)(1).Trim()).OrderBy(Function(p) p))
+        ' A slide that fails the filter is skipped, and the slides after it are still searched.
         f.rbColor1.Checked = True
         Search(f, deck, "alpha")
-        Assert.That(pages(), [Is].EqualTo("1"))
-        ' The first slide that fails the filter ends the file's search.
+        Assert.That(pages(), [Is].EqualTo("2"))
         f.rbColor2.Checked = True
         Search(f, deck, "alpha")
-        Assert.That(pages(), [Is].EqualTo(""))
+        Assert.That(pages(), [Is].EqualTo("1,3"))
         f.rbColor3.Checked = True
         Search(f, deck, "alpha")
-        Assert.That(pages(), [Is].EqualTo("1,2"))
+        Assert.That(pages(), [Is].EqualTo("1,2,3"))
     End Sub
 
     <Test>
@@ -179,6 +182,8 @@ Public Class ProgramTests
         CallPrivate(f, "txtFolderName_DragDrop", f.txtFolderName, good)
         Assert.That(good.Effect, [Is].EqualTo(DragDropEffects.Copy))
         Assert.That(f.txtFolderName.Text, [Is].EqualTo(Path.Combine(dir, "a.pptx") & Environment.NewLine & dir & Environment.NewLine))
+        ' Select Files offers the presentations and slide shows.
+        Assert.That(f.OpenFileDialog1.Filter.Split("|"c), [Is].EqualTo({"すべてのファイル (*.*)", "*.*", "プレゼンテーションとスライドショー (*.ppt*;*.pps*)", "*.ppt*;*.pps*"}))
     End Sub
 
     <Test>

@@ -335,6 +335,7 @@ Public Class clsSearch2007x
             ' On a read failure the user is told and empty text is returned, which cannot satisfy
             ' any nonblank keyword.
             System.Windows.Forms.MessageBox.Show("指定された形式のZIPファイルではありません。" & vbCr & "もう一度ファイルを選んでください", ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            objStream.Close()
             Return ""
         End Try
         objStream.Close()

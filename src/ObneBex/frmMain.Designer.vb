@@ -492,8 +492,8 @@ Partial Class frmMain
         'OpenFileDialog1
         '
         Me.OpenFileDialog1.FileName = "OpenFileDialog1"
-        Me.OpenFileDialog1.Filter = """すべてのファイル (*.*)|*.*|プレゼンテーションとスライドショー (*.ppt*;*.pps*)|*" & _
-            ".ppt*;*.pps*"""
+        Me.OpenFileDialog1.Filter = "すべてのファイル (*.*)|*.*|プレゼンテーションとスライドショー (*.ppt*;*.pps*)|*" & _
+            ".ppt*;*.pps*"
         Me.OpenFileDialog1.FilterIndex = 2
         Me.OpenFileDialog1.Multiselect = True
         '

@@ -286,13 +286,12 @@ Public Class frmMain
 
 
         Dim args As String() = Environment.GetCommandLineArgs()
-        ' Arguments after the executable path are appended as they are, with no line break between
-        ' them.
+        ' Arguments after the executable path are appended one per line, as Select Files does.
         If args.Length > 1 Then
             Dim i As Integer = 0
             For Each s As String In args
                 If i > 0 Then
-                    txtFolderName.AppendText(s)
+                    txtFolderName.AppendText(s + System.Environment.NewLine)
                 End If
                 i += 1
             Next
@@ -639,7 +638,8 @@ Public Class frmMain
         FName = txtFolderName.Text
         SrchWord = txtSearchWord.Text
 
-        If CheckInput() = True Then
+        ' A cancelled search may still be finishing; a second worker is not started beside it.
+        If CheckInput() = True AndAlso Not (workerThread IsNot Nothing AndAlso workerThread.IsAlive) Then
             canceled = False
 
             pnlSearch.Enabled = False
@@ -1090,18 +1090,17 @@ Public Class frmMain
                         Dim background = objChildSlide.Background()
                         background = Nothing
 
-                        ' 16777215 is &HFFFFFF, white. Exit For leaves the slide loop of this
-                        ' file. With either colour filter, the first slide that fails the test
-                        ' ends the search of the remaining slides of this file.
+                        ' 16777215 is &HFFFFFF, white. Continue For skips a slide that fails the
+                        ' colour filter; the remaining slides of this file are still searched.
                         If rbColor1.Checked = True Then
                             '白
                             If (objPres.SlideMaster.Background.Fill.ForeColor.RGB <> 16777215 Or objChildSlide.Background.Fill.ForeColor.RGB <> 16777215) Then    'スライドマスターが白でないor現在のスライドが白でない
-                                Exit For
+                                Continue For
                             End If
                         ElseIf rbColor2.Checked = True Then
                             '白意外
                             If (objPres.SlideMaster.Background.Fill.ForeColor.RGB = 16777215 And objChildSlide.Background.Fill.ForeColor.RGB = 16777215) Then    'スライドマスターも現在のスライドも白
-                                Exit For
+                                Continue For
                             End If
                         End If
 
@@ -1826,7 +1825,8 @@ Canceled:
         MenuStrip1.Enabled = True
 
         ' This only raises the flag. The worker stops after the current slide or file, and
-        ' ThreadCompleted or ThreadCanceled restores the remaining controls.
+        ' ThreadCompleted or ThreadCanceled restores the remaining controls. btnSearch_Click
+        ' starts no new search until then.
         canceled = True
 
     End Sub
