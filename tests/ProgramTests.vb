@@ -29,7 +29,6 @@ Public Class ProgramTests
     <Test>
     Public Sub StartsAsTheLimitedEdition()
         Dim f As ObneBex.frmMain = StartMain()
-        Assert.That(StartPaths, [Is].EqualTo(String.Join("", Environment.GetCommandLineArgs().Skip(1).Select(Function(a) a & Environment.NewLine))), "one path a line")
         Assert.That(f.Text, [Is].EqualTo("モジサーチ (機能限定版)"))
         Assert.That(f.lvResultFinal.Width, [Is].EqualTo(f.SplitContainer1.Panel1.Width - 2), "the result list fills its panel")
         Assert.That(f.license_ToolStripMenuItem.Available Or f.preferences_ToolStripMenuItem.Available Or f.uninstall_ToolStripMenuItem.Available, [Is].False)

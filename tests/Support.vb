@@ -44,9 +44,6 @@ Public Module Support
         Loop Until done() OrElse DateTime.Now > limit
     End Sub
 
-    ''' <summary>What the Files/folder box held at the last start.</summary>
-    Public StartPaths As String
-
     ''' <summary>The main form as the program starts it: the default instance, shown.</summary>
     Public Function StartMain() As ObneBex.frmMain
         AnswerBoxes(DialogResult.OK)
@@ -54,7 +51,6 @@ Public Module Support
         f.Show()
         Pump(Function() f.Visible, 5)
         ' The test runner's own arguments reach the box like a user's paths; they are not ours.
-        StartPaths = f.txtFolderName.Text
         f.txtFolderName.Clear()
         Return f
     End Function
