@@ -32,7 +32,7 @@ Friend Class Crc32
     ''' Continues the CRC crc (0 to start) over count bytes of buffer from offset and returns it.
     ''' Example: "123456789" from 0 gives &amp;HCBF43926.
     ''' </summary>
-    Public Function gw(ByVal crc As Long, ByVal buffer() As Byte, ByVal offset As Integer, ByVal count As Integer) As Long
+    Public Function ComputeChecksum(ByVal crc As Long, ByVal buffer() As Byte, ByVal offset As Integer, ByVal count As Integer) As Long
         Dim c As Long = (crc And &HFFFFFFFFL) Xor &HFFFFFFFFL
         For i As Integer = offset To offset + count - 1
             c = UpdateByte(c, buffer(i))

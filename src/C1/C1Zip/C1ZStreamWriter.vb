@@ -61,7 +61,7 @@ Namespace C1.C1Zip
         End Property
 
         Public Overrides Sub Write(ByVal buffer() As Byte, ByVal offset As Integer, ByVal count As Integer)
-            crcValue = crc.gw(crcValue, buffer, offset, count)
+            crcValue = crc.ComputeChecksum(crcValue, buffer, offset, count)
             uncompressedSize += count
             deflater.Write(buffer, offset, count)
         End Sub

@@ -202,7 +202,7 @@ Namespace C1.C1Zip
                         Exit While
                     End If
                     remaining -= bytesRead
-                    crcResult = crc.gw(crcResult, buffer, 0, bytesRead)
+                    crcResult = crc.ComputeChecksum(crcResult, buffer, 0, bytesRead)
                 End While
             Catch
                 crcResult = CLng(CrcValue) + 1
