@@ -300,9 +300,9 @@ Namespace C1.C1Zip
             End If
 
             ' The file name comes before the extra field.
-            br.ReadBytes(CInt(Me.NameLength))
+            br.ReadBytes(Me.NameLength)
             If (Me.ExtraLength > 0) Then
-                Me.ExtraData = br.ReadBytes(CInt(Me.ExtraLength))
+                Me.ExtraData = br.ReadBytes(Me.ExtraLength)
                 ParseExtraField()
             End If
             Return True
@@ -316,13 +316,12 @@ Namespace C1.C1Zip
             If ExtraData Is Nothing OrElse ExtraData.Length <= 4 Then
                 Return
             End If
-            Dim extraStream As New IO.MemoryStream(ExtraData)
-            Using extraStream
+            Using extraStream As New IO.MemoryStream(ExtraData)
                 Dim reader As New IO.BinaryReader(extraStream)
                 While (reader.PeekChar() > -1)
                     Dim headerId As UInt16 = reader.ReadUInt16()
                     Dim dataSize As UInt16 = reader.ReadUInt16()
-                    If (headerId = 1) Then
+                    If (headerId = Zip64ExtraId) Then
                         ' A ZIP64 record holds at most three 8-byte values plus a 4-byte disk
                         ' number: 3 * 8 + 4 = 28.
                         If (dataSize > 28) Then
@@ -393,7 +392,7 @@ Namespace C1.C1Zip
                         BitConverter.GetBytes(CUShort(Me.ExtraData.Length - 4)).CopyTo(Me.ExtraData, 2)
                         Me.ExtraLength = CShort(Me.ExtraData.Length)
 
-                        Me.VersionNeeded = CShort(45)
+                        Me.VersionNeeded = 45
                         Me.VersionMadeBy = Me.VersionNeeded
                     End Using
                 End Using
@@ -431,7 +430,7 @@ Namespace C1.C1Zip
             Me.ExternalAttributes = br.ReadInt32()
             Me.LocalHeaderOffset = br.ReadUInt32()
 
-            Dim nameBytes() As Byte = br.ReadBytes(CInt(Me.NameLength))
+            Dim nameBytes() As Byte = br.ReadBytes(Me.NameLength)
             ' A short read means the stream ended inside the record.
             If (nameBytes.Length <> Me.NameLength) Then
                 Dim message As String = ZipDecryption.MessageLocalizer.Localize("Zip file is corrupted (wrong entry name size).")
@@ -442,7 +441,7 @@ Namespace C1.C1Zip
             ' Must follow the 32-bit size and offset reads, because ParseExtraField replaces only
             ' the values equal to 0xFFFFFFFF.
             If (Me.ExtraLength > 0) Then
-                Me.ExtraData = br.ReadBytes(CInt(Me.ExtraLength))
+                Me.ExtraData = br.ReadBytes(Me.ExtraLength)
                 ' validate extra fields and pick up data if needed.
                 ParseExtraField()
             End If
@@ -451,13 +450,13 @@ Namespace C1.C1Zip
             ' WriteCentralHeader can encode it.
             Me.CommentText = String.Empty
             If Me.CommentLength > 0 Then
-                nameBytes = br.ReadBytes(CInt(CommentLength))
-                If nameBytes.Length <> CommentLength Then
+                Dim commentBytes() As Byte = br.ReadBytes(CommentLength)
+                If commentBytes.Length <> CommentLength Then
                     ' Zip file is corrupted
                     Dim message As String = ZipDecryption.MessageLocalizer.Localize("Zip file is corrupted (wrong entry comment size).")
                     Throw (New ZipFileException(message, Me.FileName))
                 End If
-                Me.CommentText = encoding.GetString(nameBytes, 0, nameBytes.Length)
+                Me.CommentText = encoding.GetString(commentBytes, 0, commentBytes.Length)
             End If
             Return True
         End Function
@@ -509,7 +508,7 @@ Namespace C1.C1Zip
 
             ' Fixed 46-byte part plus the variable fields. Example: a 7-byte name with no extra
             ' field and no comment gives 53.
-            Return (46 + NameLength + ExtraLength + CommentLength)
+            Return (CentralHeaderSize + NameLength + ExtraLength + CommentLength)
         End Function
         ''' <summary>
         ''' Writes the local header of this entry.
@@ -540,7 +539,7 @@ Namespace C1.C1Zip
             End If
             ' Fixed 30-byte part plus name and extra field. The local header has no
             ' version-made-by, comment or attribute fields.
-            Return (30 + NameLength + ExtraLength)
+            Return (LocalHeaderSize + NameLength + ExtraLength)
         End Function
 #End Region
 
@@ -553,7 +552,7 @@ Namespace C1.C1Zip
         ''' Example: 5,000,000,000 is written as 4,294,967,295.
         ''' </summary>
         Private Function ClampToUInt32(ByVal value As Int64) As UInt32
-            Return CUInt((If(value < UInt32.MaxValue, value And &HFFFFFFFFL, UInt32.MaxValue)))
+            Return CUInt(If(value < UInt32.MaxValue, value And &HFFFFFFFFL, UInt32.MaxValue))
         End Function
         ''' <summary>
         ''' Sets up a new entry with the given name and modification date.
@@ -580,8 +579,7 @@ Namespace C1.C1Zip
 
             SetDosDateTime(dateTime)
 
-            ' 32 is FileAttributes.Archive.
-            Me.ExternalAttributes = 32
+            Me.ExternalAttributes = IO.FileAttributes.Archive
         End Sub
         Friend ReadOnly Property HasDataDescriptor() As Boolean
             Get
@@ -675,10 +673,10 @@ Namespace C1.C1Zip
 
 
         Private Function GetEntryEnumerator() As IEnumerator(Of C1ZipEntry) Implements IEnumerable(Of C1ZipEntry).GetEnumerator
-            Return DirectCast(zipFile.EntryList.GetEnumerator, IEnumerator(Of C1ZipEntry))
+            Return zipFile.EntryList.GetEnumerator
         End Function
         Private Function GetObjectEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return DirectCast(zipFile.EntryList.GetEnumerator, IEnumerator)
+            Return zipFile.EntryList.GetEnumerator
         End Function
 
 
