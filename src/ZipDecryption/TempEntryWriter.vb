@@ -70,65 +70,64 @@ Friend Class TempEntryWriter
 
     Private Sub AddEntryToArchive()
         ' create entry from temp stream
-        Dim zae As New C1ZipEntry(parentZip)
-        zae.Initialize(sourceFileName, targetEntryName, entryDateTime)
+        Dim entry As New C1ZipEntry(parentZip)
+        entry.Initialize(sourceFileName, targetEntryName, entryDateTime)
 
         ' delete existing entry
-        Dim i As Integer = parentZip.Entries.IndexOf(zae.FileName)
+        Dim i As Integer = parentZip.Entries.IndexOf(entry.FileName)
         ' Removes any entry of the same name, so the archive ends up with one copy.
         If i >= 0 Then
             parentZip.Remove(i)
         End If
 
         ' get stream to add data to
-        Dim tempStream As IO.Stream = Nothing
+        Dim zipStream As IO.Stream = Nothing
         Try
-            tempStream = parentZip.OpenFile(parentZip.FileName)
+            zipStream = parentZip.OpenFile(parentZip.FileName)
 
             ' add header and copy data to zip stream
-            parentZip.EntryList.Add(zae)
+            parentZip.EntryList.Add(entry)
             ' The entry is written where the old central directory began. Truncating there drops
             ' that directory, and WriteArchive writes a new one later.
-            zae.LocalHeaderOffset = parentZip.BaseOffset + parentZip.CentralDirectoryOffset
-            tempStream.SetLength(zae.LocalHeaderOffset)
-            tempStream.Position = zae.LocalHeaderOffset
+            entry.LocalHeaderOffset = parentZip.BaseOffset + parentZip.CentralDirectoryOffset
+            zipStream.SetLength(entry.LocalHeaderOffset)
+            zipStream.Position = entry.LocalHeaderOffset
             ' This header does not yet carry the final sizes and CRC. It is rewritten at the same
             ' offset once they are known.
-            zae.WriteLocalHeader(tempStream)
+            entry.WriteLocalHeader(zipStream)
             Dim dataStream As IO.Stream = BaseStream
             dataStream.Position = 0
-            If zae.IsEncrypted Then
-                Dim es As New ZipEntryDecryptStream(zae, tempStream)
+            If entry.IsEncrypted Then
+                Dim encryptor As New ZipEntryDecryptStream(entry, zipStream)
                 ' A 12-byte encryption header goes before the data, which is why 12 is added to
                 ' the compressed size.
-                Dim eh(11) As Byte
-                Dim ct As Long = CLng(zae.ModifiedTime) << 16
-                es.WriteEncryptionHeader(ct, eh)
-                tempStream.Write(eh, 0, eh.Length)
-                C1ZipFile.CopyStream(es, dataStream, dataStream.Length)
-                zae.CompressedSizeRaw = MyBase.SizeCompressedLong + 12
+                Dim header(11) As Byte
+                encryptor.WriteEncryptionHeader(CLng(entry.ModifiedTime) << 16, header)
+                zipStream.Write(header, 0, header.Length)
+                C1ZipFile.CopyStream(encryptor, dataStream, dataStream.Length)
+                entry.CompressedSizeRaw = MyBase.SizeCompressedLong + 12
             Else
-                C1ZipFile.CopyStream(tempStream, dataStream, dataStream.Length)
-                zae.CompressedSizeRaw = MyBase.SizeCompressedLong
+                C1ZipFile.CopyStream(zipStream, dataStream, dataStream.Length)
+                entry.CompressedSizeRaw = MyBase.SizeCompressedLong
             End If
-            zae.UncompressedSizeRaw = MyBase.SizeUncompressedLong
-            zae.CrcValue = MyBase.Checksum
+            entry.UncompressedSizeRaw = MyBase.SizeUncompressedLong
+            entry.CrcValue = MyBase.Checksum
 
             ' write entry header
-            zae.PrepareZip64Extra()
-            tempStream.Position = zae.LocalHeaderOffset
-            zae.WriteLocalHeader(tempStream)
+            entry.PrepareZip64Extra()
+            zipStream.Position = entry.LocalHeaderOffset
+            entry.WriteLocalHeader(zipStream)
 
             ' update archive's central directory length
-            tempStream.Position = tempStream.Length
+            zipStream.Position = zipStream.Length
             ' The new central directory starts right after the appended entry data.
-            parentZip.CentralDirectoryOffset = tempStream.Position
+            parentZip.CentralDirectoryOffset = zipStream.Position
 
             ' commit changes to zip
-            parentZip.WriteArchive(tempStream)
+            parentZip.WriteArchive(zipStream)
         Finally
             ' dispose of stream
-            parentZip.CloseUnlessBatch(tempStream)
+            parentZip.CloseUnlessBatch(zipStream)
         End Try
     End Sub
 End Class
