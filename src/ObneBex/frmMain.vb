@@ -281,7 +281,6 @@ Public Class frmMain
         ToolStripStatusLabelFilename.Text = ""
         objPPT = Nothing
 
-        Dim dp As New DPAPIClass()
         initIni()
 
 
@@ -675,9 +674,6 @@ Public Class frmMain
 
     Private Sub lvResultFinal_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvResultFinal.DoubleClick
 
-        Dim lvResultFinal As ListView = New ListView
-        lvResultFinal = Me.lvResultFinal
-
         Dim strFileName, strFolder As String
 
         strFileName = lvResultFinal.Items(lvResultFinal.SelectedIndices(0)).SubItems(0).Text
@@ -935,11 +931,9 @@ Public Class frmMain
         ' Version 12 and later search three-letter-extension files with clsSearch2007, and earlier
         ' versions with clsSerachDefault. Package files always use msp2007x.
         If PPT_VERSION >= 12 Then
-            Dim itfPPT2 As New clsSearch2007
-            itfPPT = itfPPT2
+            itfPPT = New clsSearch2007
         Else
-            Dim itfPPT2 As New clsSerachDefault
-            itfPPT = itfPPT2
+            itfPPT = New clsSerachDefault
         End If
 
         Dim msp2007x As New clsSearch2007x
@@ -1085,11 +1079,6 @@ Public Class frmMain
                         slideCnt = slideCnt + 1
 
                         'マスターのテンプレートカラー（Color1-白、Color2-それ以外）をチェック
-                        Dim backgroundMaster = objPres.SlideMaster.Background()
-                        backgroundMaster = Nothing
-                        Dim background = objChildSlide.Background()
-                        background = Nothing
-
                         ' 16777215 is &HFFFFFF, white. Continue For skips a slide that fails the
                         ' colour filter; the remaining slides of this file are still searched.
                         If rbColor1.Checked = True Then
@@ -1745,13 +1734,12 @@ Canceled:
         '"sub"というサブキーを削除する
         'サブキーを消す時は、DeleteSubKeyメソッドを使用する
         'DeleteSubKeyTreeメソッドを使用すると、サブキーも削除できる
-        Dim subkey As String = "sub"
-        regkey.DeleteSubKey(subkey, False)
+        regkey.DeleteSubKey("sub", False)
 
         regkey.Close()
 
         'キー全体の削除
-        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\privelix")
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(keyName)
     End Sub
 
     Private Function checkDate(ByVal s As String) As Boolean
