@@ -1,6 +1,6 @@
 Namespace ObneBex
 ''' <summary>
-''' Version Information dialog. frmMain's Form1_Load fills LabelPPTVersion.
+''' Version Information dialog. frmMain's frmMain_Load fills LabelPPTVersion.
 ''' </summary>
 Public Class AboutBox1
 

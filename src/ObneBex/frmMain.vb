@@ -164,7 +164,7 @@ Public Class frmMain
 
         InitializeComponent()
 
-        ' This runs before the language setting is applied, because initIni runs in Form1_Load.
+        ' This runs before the language setting is applied, because initIni runs in frmMain_Load.
         ' lngCode is still 1 here, so the dialog texts set here are Japanese; lang_ja and lang_en
         ' later rewrite some of them.
         is_unRegistared()
@@ -208,7 +208,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' The constructor cannot close the form, so a quit decided during registration is carried
         ' out here.
@@ -458,7 +458,7 @@ Public Class frmMain
             End If
         End If
 
-        ' is_quit makes New skip the announcement and makes Form1_Load close the form at once.
+        ' is_quit makes New skip the announcement and makes frmMain_Load close the form at once.
         If frmRegist.flg_data1.Text = "quit" Then
             is_quit = True
             Application.Exit()
@@ -715,7 +715,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub バージョン情報ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles versionInfo_ToolStripMenuItem.Click
+    Private Sub versionInfo_ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles versionInfo_ToolStripMenuItem.Click
         AboutBox1.ShowDialog()
     End Sub
 
@@ -1406,7 +1406,7 @@ Canceled:
         End If
     End Sub
 
-    Private Sub 終了ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles quit_ToolStripMenuItem.Click
+    Private Sub quit_ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles quit_ToolStripMenuItem.Click
         Me.Close()
     End Sub
 
@@ -1780,7 +1780,7 @@ Canceled:
             ElseIf lngCode = 2 Then
                 Me.Text = "ObneBex"
             End If
-            ' Undoes what Form1_Load hides or disables for the limited edition.
+            ' Undoes what frmMain_Load hides or disables for the limited edition.
             Page_ToolStripMenuItem1.Enabled = True
             Slide_ToolStripMenuItem1.Enabled = True
             Note_ToolStripMenuItem1.Enabled = True

@@ -2,7 +2,7 @@ Namespace ObneBex
 Public Class frmPreferences
 
     '結果一覧の「OK」ボタンがクリックされた場合
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
+    Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
 
 
         frmMain.Page_ToolStripMenuItem1.Checked = Pages_CheckBox.Checked
@@ -30,7 +30,7 @@ Public Class frmPreferences
     End Sub
 
     '結果一覧の「保存」ボタンがクリックされた場合
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
 
         ' Stored as "1" or "0"; loading only tests for "0".
         If Pages_CheckBox.Checked = True Then
@@ -68,7 +68,7 @@ Public Class frmPreferences
     End Sub
 
     '結果一覧の「キャンセル」ボタンがクリックされた場合
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
