@@ -860,8 +860,8 @@ Public Class frmMain
 
         Dim files() As String
 
-        Dim arrTemp2() As Integer
-        Dim arrTemp3() As Integer
+        Dim hitPages() As Integer
+        Dim hitPlaces() As Integer
 
         Dim ProtectedFlg As Boolean = False
 
@@ -972,9 +972,9 @@ Public Class frmMain
                     Dim fileHitFlgSlides As Boolean = False
                     Dim fileHitFlgNotes As Boolean = False
 
-                    If arrTemp2 IsNot Nothing Then Array.Clear(arrTemp2, 0, UBound(arrTemp2))
+                    If hitPages IsNot Nothing Then Array.Clear(hitPages, 0, UBound(hitPages))
 
-                    If arrTemp3 IsNot Nothing Then Array.Clear(arrTemp3, 0, UBound(arrTemp3))
+                    If hitPlaces IsNot Nothing Then Array.Clear(hitPlaces, 0, UBound(hitPlaces))
 
                     file_name = lstResult.Items(cnt).ToString
 
@@ -1119,15 +1119,15 @@ Public Class frmMain
                         End If
 
                         If fileHitFlgPage2 Or fileHitFlgNotes2 Then
-                            ReDim Preserve arrTemp2(slideHitCnt) '検索にヒットしたページを格納;ヒットしたページの数だけ格納枠を作成
-                            arrTemp2(slideHitCnt) = slideCnt '検出されたページに枠を割り当てる
+                            ReDim Preserve hitPages(slideHitCnt) '検索にヒットしたページを格納;ヒットしたページの数だけ格納枠を作成
+                            hitPages(slideHitCnt) = slideCnt '検出されたページに枠を割り当てる
                             ' The codes add up. A page hit in both slide text and notes gets 1 + 2
                             ' = 3, which the Select Case below turns into two "○" marks.
                             If fileHitFlgPage2 = True Then fileHitFlgPageAll = fileHitFlgPageAll + 1
                             If fileHitFlgNotes2 = True Then fileHitFlgPageAll = fileHitFlgPageAll + 2
 
-                            ReDim Preserve arrTemp3(slideHitCnt) '検索にヒットした場所を格納するための配列 1=スライドのみ・2=ノートのみ・3=スライド・ノート
-                            arrTemp3(slideHitCnt) = fileHitFlgPageAll '検出された位置を割り当てる
+                            ReDim Preserve hitPlaces(slideHitCnt) '検索にヒットした場所を格納するための配列 1=スライドのみ・2=ノートのみ・3=スライド・ノート
+                            hitPlaces(slideHitCnt) = fileHitFlgPageAll '検出された位置を割り当てる
 
                             slideHitCnt = slideHitCnt + 1
                             slideHitCntAll = slideHitCntAll + 1
@@ -1195,7 +1195,7 @@ Public Class frmMain
                         ' UBound is this file's last hit index. slideHitCnt restarted at 0 for the
                         ' file, and each ReDim Preserve resized the array from there. Rows are
                         ' added from the last hit page to the first.
-                        For i = UBound(arrTemp2) To 0 Step -1
+                        For i = UBound(hitPages) To 0 Step -1
 
                             Dim lvi As New ListViewItem(f.Name)
                             If Page_ToolStripMenuItem1.Checked = False Then   'スライド数
@@ -1204,11 +1204,11 @@ Public Class frmMain
                                 ' Pads the page number to four characters so that text order
                                 ' follows number order. Example: 7 becomes "   7" and 12 becomes "
                                 ' 12", and "   7" sorts first.
-                                lvi.SubItems.Add(Right("    " + arrTemp2(i).ToString, 4))
+                                lvi.SubItems.Add(Right("    " + hitPages(i).ToString, 4))
                             End If
 
                             If isLimitedEdition = False Then
-                                Select Case arrTemp3(i)
+                                Select Case hitPlaces(i)
                                     Case 3
                                         lvi.SubItems.Add("○")    'スライド
                                         lvi.SubItems.Add("○")    'ノート
