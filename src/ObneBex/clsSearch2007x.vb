@@ -54,7 +54,7 @@ Public Class clsSearch2007x
 
     ''' --------------------------------------------------------------------
     ''' <summary>
-    ''' SearchTextForSlidesライド検索
+    ''' SearchTextForSlidesスライド検索
     ''' </summary>
     ''' <param name="arySearchStrings">検索キーワード[]</param>
     ''' <param name="objZip">対象Zipファイル</param>
@@ -128,7 +128,6 @@ Public Class clsSearch2007x
                                          , ByVal prmShapeType As String _
                                          ) As Integer
         Dim ret As Integer = 0
-        Dim fn As String = ""
 
         If prmShapeType = "notesSlide" Then
             Try
@@ -228,8 +227,7 @@ Public Class clsSearch2007x
         Dim body As String = zipRead(objZip, fn)
 
         Dim r As New Regex(strPattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        Dim mc As MatchCollection = r.Matches(body)
-        Return mc
+        Return r.Matches(body)
 
     End Function
 
@@ -328,8 +326,7 @@ Public Class clsSearch2007x
         Dim objStream As IO.Stream = objZip.Entries(fn).OpenReader
         Dim xml As String = ""
         Try
-            ' Code page 65001 is UTF-8, the encoding of the package XML.
-            Dim objStreamReader As New IO.StreamReader(objStream, System.Text.Encoding.GetEncoding(65001))
+            Dim objStreamReader As New IO.StreamReader(objStream, System.Text.Encoding.UTF8)
             xml = objStreamReader.ReadToEnd()
         Catch ex As Exception
             ' On a read failure the user is told and empty text is returned, which cannot satisfy
